@@ -1,23 +1,6 @@
 Option Explicit On 
 
-Module GlobalCalls
-
-#Region "Basic String Replace Stuff"
-
-    ''' <summary>
-    ''' Replace here is case-sensitive.
-    ''' </summary>
-    Public Function stringReplace(ByVal baseString As String, ByVal stringToSearchFor As String, ByVal stringToReplaceWith As String) As String
-        Dim inTemp As String = ""
-        Dim outTemp As String = ""
-
-        inTemp = baseString
-        outTemp = Replace(inTemp, stringToSearchFor, stringToReplaceWith)
-        Return outTemp
-
-    End Function
-
-#End Region
+Partial Module GlobalCalls
 
 #Region "Extended String Replacement Functions"
 

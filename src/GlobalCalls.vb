@@ -1,6 +1,6 @@
 Imports VB = Microsoft.VisualBasic
 
-Public Module GlobalCalls
+Partial Public Module GlobalCalls
     Declare Auto Sub Sleep Lib "kernel32" Alias "Sleep" (ByVal dwMilliseconds As Long)
 
     ''' <summary>

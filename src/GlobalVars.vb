@@ -7,6 +7,7 @@ Public Module GlobalVars
 #Region "Settings Vars"
     ''' <summary>
     ''' Each setting starts at its value from Constants until the user's choices replace it.
+    ''' WAFileCache must be set before LoadCacheFile or SaveCacheFile, which append it to WAAppDir.
     ''' </summary>
     Public WAFileCache As String = Constants.WADefaultFileCache ' User setting for file location
     Public WADirWTF As String = Constants.WADefaultDirWTF   ' User setting for active WTF folder
@@ -16,6 +17,9 @@ Public Module GlobalVars
     Public WADirWoW As String = Constants.WADefaultDirWoW
     Public WAFileWinamp As String = Constants.WADefaultFileWinamp
 
+    ''' <summary>
+    ''' Set True by every AddConfig call and cleared by SaveConfigFile.
+    ''' </summary>
     Public WAChangesMade As Boolean = False 'Flag for user changes that need to be saved
     Public WAValidWTF As Boolean = True
     ''' <summary>
