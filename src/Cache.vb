@@ -211,6 +211,7 @@ Module Cache
 
         If fsCacheFileToWrite.CanWrite = TRUE_VALUE Then
             Dim fwCacheFileToWrite As New IO.StreamWriter(fsCacheFileToWrite)
+            fwCacheFileToWrite.NewLine = CrLF
             For cntCacheItem = 0 To WACacheBox.Items.Count - 1
                 fwCacheFileToWrite.WriteLine(UCase(Trim(CStr(WACacheBox.Items(cntCacheItem)))))
             Next cntCacheItem

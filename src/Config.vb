@@ -74,6 +74,7 @@ Module Config
 
         If fsConfigFileToWrite.CanWrite = TRUE_VALUE Then
             Dim fwConfigFileToWrite As New IO.StreamWriter(fsConfigFileToWrite)
+            fwConfigFileToWrite.NewLine = CrLF
             strConfigText = ""
             For cntConfigLine = 0 To UBound(WAConfigArray)
                 fwConfigFileToWrite.WriteLine(UCase(Trim(WAConfigArray(cntConfigLine))))
@@ -134,9 +135,8 @@ Module Config
 
     ''' <summary>
     ''' Rebuilds the whole of WAConfigArray. Returns True only when the entry was appended because
-    ''' it was not found in its section. The entry match is by prefix, so the first line in the
-    ''' section that starts with the entry name is replaced, e.g. "SHOWSONG" matches "SHOWSONGHORIZ
-    ''' &gt; 50".
+    ''' it was not found in its section. The entry match is on the whole name before constDIV, so
+    ''' "SHOWSONG" does not match "SHOWSONGHORIZ &gt; 50".
     ''' </summary>
     Public Function AddConfig(ByVal strKeyToAdd As String, ByVal strEntryToAdd As String, ByVal strValueToAdd As String) As Boolean
 
@@ -206,7 +206,7 @@ Module Config
                 ' if we are in the key, but have NOT yet found the entry
 
                 If Len(strRead) > 0 Then
-                    If StrComp(Left(strRead, Len(strEntryToAdd)), strEntryToAdd) = 0 Then
+                    If StrComp(Trim(Split(strRead, constDIV)(0)), strEntryToAdd) = 0 Then
                         'found the entry
                         If StrComp(strValueToAdd, constNOTHING) <> 0 Then
                             ' The line is rebuilt as "ENTRY > VALUE", e.g. "DELAY > 200".
@@ -318,7 +318,7 @@ Module Config
             If strRead.Length > 0 Then lineFirstChar = CChar(strRead.Substring(0, 1))
             If FOUND_KEY = TRUE_VALUE Then
                 aTempLine = Split(strRead, constDIV)
-                ' Unlike AddConfig, this is an exact match on the text before ">". A matching line
+                ' Like AddConfig, this is an exact match on the text before ">". A matching line
                 ' must contain constDIV, or aTempLine(1) throws.
                 If Trim(aTempLine(0)) = searchENTRY Then ' this should be case insensitive but binary is not
 

@@ -26,7 +26,7 @@ Public Class MainForm
             Dim intMsgBoxReply = MsgBox("You have made changes to your configuration.  To overwrite the old configuration file, press ""Yes"".  If you wish to exit anyway, press ""No"".  If you wish to cancel, press ""Cancel"".", MsgBoxStyle.YesNoCancel, "Overwrite Changes?")
             Dim bCloseApp As Boolean
             If intMsgBoxReply = MsgBoxResult.Yes Or intMsgBoxReply = MsgBoxResult.No Then
-                ASaveConfigurationFile()
+                If intMsgBoxReply = MsgBoxResult.Yes Then ASaveConfigurationFile()
                 bCloseApp = False
             ElseIf intMsgBoxReply = MsgBoxResult.Cancel Then
                 bCloseApp = True
@@ -506,10 +506,8 @@ Public Class MainForm
         End If
         Dim checkFile As Boolean = File.Exists(WAFileWinamp)
         If checkFile = False Then
-            WAValidWTF = False
             ALog("Could not find Winamp application.", 3)
         Else
-            WAValidWTF = True
             ALog("Found Winamp Application", 3)
         End If
 
