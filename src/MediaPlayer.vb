@@ -11,9 +11,11 @@ Public Module MediaPlayer
     Public Const WINAMP_IPC_PLAYFILE As Integer = 100
 
     ' Import the necessary DLLs to control Winamp.
+    ' Passed as plain strings, which FindWindow only reads: Mono cannot marshal a Nothing title
+    ' as a Declare's usual writable string.
     Declare Auto Function FindWindow Lib "user32" ( _
-        ByVal lpClassName As String, _
-        ByVal lpWindowName As String) As IntPtr
+        <MarshalAs(UnmanagedType.LPTStr)> ByVal lpClassName As String, _
+        <MarshalAs(UnmanagedType.LPTStr)> ByVal lpWindowName As String) As IntPtr
 
     Declare Function CopyDataSendMessage Lib "user32" Alias "SendMessageA" ( _
         ByVal hWnd As IntPtr, _
