@@ -30,21 +30,32 @@ Public Class PlayerTests
     End Sub
 
     <Fact>
-    Public Sub ControlNextMovesTheTrack()
+    Public Sub ControlCommandsDriveWinamp()
         NewAppDir()
         WriteZones()
         Dim winamp As Process = StartWinamp()
-        Dim result As String
-        Dim track As Integer
+        Dim hwnd As IntPtr = FindWinampWindow()
+        Dim printed As String
         Try
             WADoCommand("NORMAL", "GOLDSHIRE", "ELWYNN FOREST")
-            result = WADoCommand("CONTROL", "NEXT", "")
-            track = WAC_GetTrackPos(FindWinampWindow())
+            Assert.Contains("Issuing NEXT Command to Winamp", WADoCommand("CONTROL", "NEXT", ""))
+            Assert.Equal(2, WAC_GetTrackPos(hwnd))
+            WADoCommand("CONTROL", "PREV", "")
+            Assert.Equal(1, WAC_GetTrackPos(hwnd))
+            WADoCommand("CONTROL", "PAUSE", "")
+            Assert.Equal(3, WAC_GetStatus(hwnd))
+            WADoCommand("CONTROL", "STOP", "")
+            Assert.Equal(0, WAC_GetStatus(hwnd))
+            WADoCommand("CONTROL", "PLAY", "")
+            Assert.Equal(1, WAC_GetStatus(hwnd))
+            WADoCommand("CONTROL", "VOLUP", "")
+            WADoCommand("CONTROL", "VOLDN", "")
+            Assert.Contains("Issuing DANCE Command to Winamp", WADoCommand("CONTROL", "DANCE", ""))
         Finally
-            StopWinamp(winamp)
+            printed = StopWinamp(winamp)
         End Try
-        Assert.Contains("Issuing NEXT Command to Winamp", result)
-        Assert.Equal(2, track)
+        Assert.Contains("(volume up)", printed)
+        Assert.Contains("(volume down)", printed)
     End Sub
 
     <Fact>
@@ -73,6 +84,49 @@ Public Class PlayerTests
         Assert.Equal(3, track)
         Assert.InRange(position, 42000, 45000)
         Assert.Equal("THREE", song)
+    End Sub
+
+    <Fact>
+    Public Sub AChangedPlaylistIsNotResumed()
+        NewAppDir()
+        WriteZones()
+        Dim winamp As Process = StartWinamp()
+        Dim returning As String
+        Dim track As Integer
+        Try
+            Dim hwnd As IntPtr = FindWinampWindow()
+            WADoCommand("NORMAL", "GOLDSHIRE", "ELWYNN FOREST")
+            WAC_Next(hwnd)
+            WADoCommand("NORMAL", "GOLDSHIRE", "DUSKWOOD")
+            File.SetLastWriteTime("ZONE1.M3U", Date.Now.AddHours(1))
+            returning = WADoCommand("NORMAL", "GOLDSHIRE", "ELWYNN FOREST")
+            track = WAC_GetTrackPos(hwnd)
+        Finally
+            StopWinamp(winamp)
+        End Try
+        Assert.Contains("Found cache data for this playlist, but playlist is newer than entry.", returning)
+        Assert.Equal(1, track)
+    End Sub
+
+    <Fact>
+    Public Sub ANewSongTitleShowsTheTitleWindowWhileMonitoring()
+        NewAppDir()
+        WriteZones()
+        Dim winamp As Process = StartWinamp()
+        Dim form As MainForm = ShowMainForm()
+        Try
+            WADoCommand("NORMAL", "GOLDSHIRE", "ELWYNN FOREST")
+            WAShowSong = True
+            form.timerMonitor_Tick(Nothing, EventArgs.Empty)
+            Assert.True(osdwindow.Visible)
+            Assert.Equal("ONE" & vbCrLf & "(ZONE1.M3U)", osdwindow.lblText.Text)
+            Assert.Equal("ONE", WALastWinAMPSong)
+        Finally
+            StopWinamp(winamp)
+            osdwindow.Close()
+            WAChangesMade = False
+            form.Dispose()
+        End Try
     End Sub
 
     <Fact>
