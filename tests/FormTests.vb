@@ -1,11 +1,6 @@
 ''' <summary>The jobs of the main window, through its own handlers.</summary>
 Public Class FormTests
 
-    Private Sub Quietly(ByVal form As MainForm)
-        WAChangesMade = False
-        form.Dispose()
-    End Sub
-
     <Fact>
     Public Sub LeavingTheBoxesClampsDelayAndIterations()
         NewAppDir()

@@ -28,8 +28,7 @@ Public Class MonitorTests
             For Each winamp As Process In Process.GetProcessesByName("WINAMP.EXE")
                 StopWinamp(winamp)
             Next
-            WAChangesMade = False
-            form.Dispose()
+            Quietly(form)
         End Try
     End Sub
 
@@ -71,8 +70,7 @@ Public Class MonitorTests
             Assert.Contains("Attempting to issue command to WINAMP: PLAY", LogText(form))
             Assert.Equal(0, intCurrentIteration)
         Finally
-            WAChangesMade = False
-            form.Dispose()
+            Quietly(form)
         End Try
     End Sub
 
@@ -92,8 +90,7 @@ Public Class MonitorTests
             Assert.Equal(constNOTHING, ParseWTF("SET OTHER ""1-NORMAL"""))
             Assert.Equal(constNOTHING, ParseWTF("SET WOWAMP ""1"""))
         Finally
-            WAChangesMade = False
-            form.Dispose()
+            Quietly(form)
         End Try
     End Sub
 
@@ -109,8 +106,7 @@ Public Class MonitorTests
             form.timerMonitor_Tick(Nothing, EventArgs.Empty)
             Assert.Contains("New command detected while monitoring CONFIG.WTF.", form.txtMonitoring.Text)
         Finally
-            WAChangesMade = False
-            form.Dispose()
+            Quietly(form)
         End Try
     End Sub
 

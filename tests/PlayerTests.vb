@@ -124,8 +124,7 @@ Public Class PlayerTests
         Finally
             StopWinamp(winamp)
             osdwindow.Close()
-            WAChangesMade = False
-            form.Dispose()
+            Quietly(form)
         End Try
     End Sub
 

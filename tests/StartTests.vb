@@ -20,8 +20,7 @@ Public Class StartTests
             Assert.Contains("Loaded 2 cached entries.", LogText(form))
             Assert.False(WAChangesMade)
         Finally
-            WAChangesMade = False
-            form.Dispose()
+            Quietly(form)
         End Try
     End Sub
 

@@ -76,6 +76,12 @@ Public Module TestSupport
         Return form
     End Function
 
+    ''' <summary>Disposes of a form without the unsaved-changes question.</summary>
+    Public Sub Quietly(ByVal form As MainForm)
+        WAChangesMade = False
+        form.Dispose()
+    End Sub
+
     Public Function LogText(ByVal form As MainForm) As String
         Dim lines As New System.Collections.Generic.List(Of String)
         For Each item As Object In form.lstEvents.Items
