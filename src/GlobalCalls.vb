@@ -108,12 +108,20 @@ Partial Public Module GlobalCalls
 
         'Now decide what to do
         Select Case strCommand
-            ' Lookup order for combat: zone combat, zone area, zone normal, playlist normal,
-            ' default normal. The first hit wins.
+            ' Lookup order for combat: zone combat, playlist combat, default combat, zone area,
+            ' zone normal, playlist normal, default normal. The first hit wins.
             Case WACommandCombat
                 'First, try to find a zone specific combat entry
                 strReturn = strReturn & "Attempting to play [" & strZone & "]\" & WAEntryCombat & "..." & CrLF
                 strFoundConfig = SearchConfig(strZone, WAEntryCombat)
+                If strFoundConfig = constNOTHING Then
+                    strReturn = strReturn & "Attempting to play [" & WAPlayListKey & "]\" & WAEntryCombat & "..." & CrLF
+                    strFoundConfig = SearchConfig(WAPlayListKey, WAEntryCombat)
+                End If
+                If strFoundConfig = constNOTHING Then
+                    strReturn = strReturn & "Attempting to play [" & WADefaultKey & "]\" & WAEntryCombat & "..." & CrLF
+                    strFoundConfig = SearchConfig(WADefaultKey, WAEntryCombat)
+                End If
                 If strFoundConfig = constNOTHING Then
                     strReturn = strReturn & "Attempting to play [" & strZone & "]\" & strMinimap & "..." & CrLF
                     strFoundConfig = SearchConfig(strZone, strMinimap)

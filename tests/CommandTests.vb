@@ -8,7 +8,8 @@ Public Class CommandTests
     <Fact>
     Public Sub EachLookupChainTriesItsEntriesInOrder()
         NewAppDir()
-        Assert.Equal(New String() {"Attempting to play [ZONE]\DEFAULTCOMBAT...", "Attempting to play [ZONE]\AREA...", "Attempting to play [ZONE]\DEFAULTMUSIC...",
+        Assert.Equal(New String() {"Attempting to play [ZONE]\DEFAULTCOMBAT...", "Attempting to play [PLAYLIST]\DEFAULTCOMBAT...", "Attempting to play [DEFAULT]\DEFAULTCOMBAT...",
+                                   "Attempting to play [ZONE]\AREA...", "Attempting to play [ZONE]\DEFAULTMUSIC...",
                                    "Attempting to play [PLAYLIST]\DEFAULTMUSIC...", "Attempting to play [DEFAULT]\DEFAULTMUSIC..."}, Attempts(WADoCommand("combat", "area", "zone")))
         Assert.Equal(New String() {"Attempting to play [ZONE]\AREA...", "Attempting to play [ZONE]\DEFAULTMUSIC...",
                                    "Attempting to play [PLAYLIST]\DEFAULTMUSIC...", "Attempting to play [DEFAULT]\DEFAULTMUSIC..."}, Attempts(WADoCommand("NORMAL", "AREA", "ZONE")))
@@ -30,6 +31,14 @@ Public Class CommandTests
         Assert.Contains("Entry Found!  Attempting to play AREA.M3U...", WADoCommand("COMBAT", "AREA", "ZONE"))
         Assert.Contains("Entry Found!  Attempting to play CALM.M3U...", WADoCommand("NORMAL", "ELSEWHERE", "ZONE"))
         Assert.Contains("Entry Found!  Attempting to play DEATH.M3U...", WADoCommand("DEAD", "AREA", "ZONE"))
+    End Sub
+
+    <Fact>
+    Public Sub CombatWithoutZoneCombatMusicPlaysTheDefaultCombatMusic()
+        NewAppDir()
+        AddConfig(WAPlayListKey, WAEntryCombat, "COMBAT.M3U")
+        AddConfig(WADefaultKey, WAEntryNormal, "CALM.M3U")
+        Assert.Contains("Entry Found!  Attempting to play COMBAT.M3U...", WADoCommand("COMBAT", "DEFIAS", "WESTFALL"))
     End Sub
 
     <Fact>
