@@ -1,7 +1,7 @@
 Imports VB = Microsoft.VisualBasic
 
 Partial Public Module GlobalCalls
-    Declare Auto Sub Sleep Lib "kernel32" Alias "Sleep" (ByVal dwMilliseconds As Long)
+    Declare Auto Sub Sleep Lib "kernel32" Alias "Sleep" (ByVal dwMilliseconds As Integer)
 
     ''' <summary>
     ''' Created up front so the first call to osd has a window to close.
@@ -67,7 +67,8 @@ Partial Public Module GlobalCalls
             Dim intIndex3 As Integer
             intIndex2 = InStr(intIndex + 1, strWTF, Chr(34))
             intIndex3 = InStr(intIndex2 + 1, strWTF, Chr(34))
-            strReturn = Mid(strWTF, intIndex2 + 1, intIndex3 - intIndex2 - 1)
+            ' Without both quotes there is no value, and the result stays constNOTHING.
+            If intIndex3 > 0 Then strReturn = Mid(strWTF, intIndex2 + 1, intIndex3 - intIndex2 - 1)
             ' A value of fewer than two characters counts as not found.
             If strReturn.Length < 2 Then
                 strReturn = constNOTHING
@@ -402,7 +403,7 @@ Partial Public Module GlobalCalls
         End While
 
 
-        If strnewsource = "" And strsource <> "" Then
+        If InStr(strsource, strpattern) = 0 Then
             strnewsource = strsource
         End If
 

@@ -219,7 +219,7 @@ Public Class MainForm
         ' box.
         strLastTickMessage = ""
         gbxConfig.Show()
-        gbxMonitoring.Show()
+        gbxMonitoring.Hide()
         ALog("Monitoring of " & WAFileWTF & " Stopped.")
     End Sub
     ''' <summary>
@@ -404,7 +404,7 @@ Public Class MainForm
             WASuppressLog = False
         End If
 
-        If GetSetting(cfgShowSong, WADefaultSuppressLog).Substring(0, 1) = "Y" Then
+        If GetSetting(cfgShowSong, WADefaultShowSong).Substring(0, 1) = "Y" Then
             chkShowSong.Checked = True
             WAShowSong = True
         Else

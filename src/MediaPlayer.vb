@@ -400,9 +400,9 @@ Public Module MediaPlayer
         Dim wmResult As Object
 
         iCommand = WINAMPClass.WM_USER_IDs.SetTrackPos
-        ' The value sent is trackpos + 1. Callers pass the same number WAC_GetTrackPos returns,
-        ' and PlayFile checks the track it lands on afterwards with Prev and Next steps.
-        wmResult = SendMessage(hwind, WINAMPClass.WM_USER, trackpos + 1, iCommand)
+        ' Callers pass the same number WAC_GetTrackPos returns, one above the player's own index,
+        ' so the value sent is trackpos - 1. PlayFile checks the track it lands on afterwards.
+        wmResult = SendMessage(hwind, WINAMPClass.WM_USER, trackpos - 1, iCommand)
 
         If iCommand <> lastCommandID Then
             Sleep(5)

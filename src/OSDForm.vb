@@ -40,7 +40,6 @@ Partial Public Class OSDForm
 
         Me.Visible = False
 
-        InitializeComponent()
         Me.timerShow.Stop()
         Me.TopMost = True
 

@@ -2,7 +2,7 @@
    Mono loads it as libkernel32.so. */
 #include <time.h>
 
-void Sleep(long long milliseconds)
+void Sleep(unsigned int milliseconds)
 {
     struct timespec t = { milliseconds / 1000, (milliseconds % 1000) * 1000000L };
     if (milliseconds > 0)

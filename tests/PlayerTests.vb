@@ -120,6 +120,7 @@ Public Class PlayerTests
             form.timerMonitor_Tick(Nothing, EventArgs.Empty)
             Assert.True(osdwindow.Visible)
             Assert.Equal("ONE" & vbCrLf & "(ZONE1.M3U)", osdwindow.lblText.Text)
+            Assert.Equal(1, osdwindow.Controls.Count)
             Assert.Equal("ONE", WALastWinAMPSong)
         Finally
             StopWinamp(winamp)
