@@ -308,9 +308,9 @@ Module Config
         FOUND_ENTRY = False
         searchKEY = Trim(UCase(searchKEY))
         searchENTRY = Trim(UCase(searchENTRY))
-        ' searchKEY must be non-empty, because Substring throws on an empty string.
-        If searchKEY.Substring(0, 1) <> "[" Then searchKEY = "[" & searchKEY ' if [ is not at front, add it
-        If searchKEY.Substring(searchKEY.Length - 1, 1) <> "]" Then searchKEY = searchKEY & "]"
+        ' An empty searchKEY becomes "[]", which no section is named.
+        If Left(searchKEY, 1) <> "[" Then searchKEY = "[" & searchKEY ' if [ is not at front, add it
+        If Right(searchKEY, 1) <> "]" Then searchKEY = searchKEY & "]"
         For cntTarget = 0 To UBound(WAConfigArray)
             Dim strRead As String
             strRead = WAConfigArray(cntTarget)
@@ -318,9 +318,9 @@ Module Config
             If strRead.Length > 0 Then lineFirstChar = CChar(strRead.Substring(0, 1))
             If FOUND_KEY = TRUE_VALUE Then
                 aTempLine = Split(strRead, constDIV)
-                ' Like AddConfig, this is an exact match on the text before ">". A matching line
-                ' must contain constDIV, or aTempLine(1) throws.
-                If Trim(aTempLine(0)) = searchENTRY Then ' this should be case insensitive but binary is not
+                ' Like AddConfig, this is an exact match on the text before ">". A line without
+                ' constDIV, such as a blank one, holds no value and never matches.
+                If Trim(aTempLine(0)) = searchENTRY And UBound(aTempLine) > 0 Then ' this should be case insensitive but binary is not
 
                     'if the entry has been found, then we need to snatch the value and type
                     FOUND_ENTRY = True

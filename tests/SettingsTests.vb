@@ -57,6 +57,8 @@ Public Class SettingsTests
         Assert.Equal("Z.M3U", SearchConfig("[ZONE]", WAEntryNormal))
         Assert.Equal("300", GetSetting(cfgDelay, "200"))
         Assert.Equal("5", GetSetting(cfgIterations, "5"))
+        Assert.Equal(constNOTHING, SearchConfig(WADefaultKey, ""))
+        Assert.Equal(constNOTHING, SearchConfig("", WAEntryNormal))
     End Sub
 
     <Fact>
