@@ -24,10 +24,10 @@ Partial Module GlobalCalls
     ''' <summary>
     ''' Pads the inside of brackets, e.g. "[DEFAULT]" becomes "[ DEFAULT ]".
     ''' </summary>
-    Function strBracketAdute(ByVal str As String) As String
+    Function strBracketPad(ByVal str As String) As String
 
-        strBracketAdute = Replace(str, "[", "[ ")
-        strBracketAdute = Replace(strBracketAdute, "]", " ]")
+        strBracketPad = Replace(str, "[", "[ ")
+        strBracketPad = Replace(strBracketPad, "]", " ]")
 
     End Function
 
