@@ -140,7 +140,6 @@ Module Cache
     ''' </summary>
     Public Function LoadCacheFile() As Integer
 
-        Const TRUE_VALUE As Boolean = True
         Dim strTemp As String
         Dim strFilename
         Dim filesPointer As Integer
@@ -153,7 +152,7 @@ Module Cache
 
         strTemp = ""
 
-        If System.IO.File.Exists(CStr(strFilename)) = TRUE_VALUE Then
+        If System.IO.File.Exists(CStr(strFilename)) = True Then
 
             ' Create an instance of a StreamReader to read from a file.
             Dim filestreamInput As New IO.FileStream(CStr(strFilename), IO.FileMode.Open)
@@ -196,7 +195,6 @@ Module Cache
 
     Public Function SaveCacheFile() As Boolean
 
-        Const TRUE_VALUE As Boolean = True
         Dim strFilename As String
         Dim boolStatus As Boolean
         Dim fsCacheFileToWrite As IO.FileStream
@@ -209,7 +207,7 @@ Module Cache
         ' open the file for writing
         fsCacheFileToWrite = New IO.FileStream(strFilename, IO.FileMode.Create)
 
-        If fsCacheFileToWrite.CanWrite = TRUE_VALUE Then
+        If fsCacheFileToWrite.CanWrite = True Then
             Dim fwCacheFileToWrite As New IO.StreamWriter(fsCacheFileToWrite)
             fwCacheFileToWrite.NewLine = CrLF
             For cntCacheItem = 0 To WACacheBox.Items.Count - 1

@@ -11,12 +11,11 @@ Module Config
     Public WAConfigArray() As String
 
     Public Function LoadConfigFile() As String
-        Const TRUE_VALUE As Boolean = True
         Dim strFilename As String = CStr(WAAppDir + WAFileConfig)
         Dim strStatus As String = ""
         Dim cntConfigArray As Integer
 
-        If System.IO.File.Exists(strFilename) = TRUE_VALUE Then
+        If System.IO.File.Exists(strFilename) = True Then
 
             strStatus = strStatus & "Reading Config File: " & WAFileConfig & CrLF
 
@@ -56,7 +55,6 @@ Module Config
     End Function
 
     Public Function SaveConfigFile() As String
-        Const TRUE_VALUE As Boolean = True
         Dim strStatus As String
         Dim strFilename As String
         Dim fsConfigFileToWrite As IO.FileStream
@@ -72,7 +70,7 @@ Module Config
         ' open the file for writing
         fsConfigFileToWrite = New IO.FileStream(strFilename, IO.FileMode.Create)
 
-        If fsConfigFileToWrite.CanWrite = TRUE_VALUE Then
+        If fsConfigFileToWrite.CanWrite = True Then
             Dim fwConfigFileToWrite As New IO.StreamWriter(fsConfigFileToWrite)
             fwConfigFileToWrite.NewLine = CrLF
             strConfigText = ""
@@ -296,7 +294,6 @@ Module Config
 
     ' search the key for an entry
     Function SearchConfig(ByVal searchKEY As String, ByVal searchENTRY As String)
-        Const TRUE_VALUE As Boolean = True
         Dim aTempLine As Array
         Dim FOUND_KEY As Boolean
         Dim FOUND_ENTRY As Boolean
@@ -316,7 +313,7 @@ Module Config
             strRead = WAConfigArray(cntTarget)
             lineFirstChar = Nothing
             If strRead.Length > 0 Then lineFirstChar = CChar(strRead.Substring(0, 1))
-            If FOUND_KEY = TRUE_VALUE Then
+            If FOUND_KEY = True Then
                 aTempLine = Split(strRead, constDIV)
                 ' Like AddConfig, this is an exact match on the text before ">". A line without
                 ' constDIV, such as a blank one, holds no value and never matches.

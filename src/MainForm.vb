@@ -21,8 +21,7 @@ Public Class MainForm
         AUpdateDelayIter()
 
         'See if user wants to save changes 
-        Dim bReply As Boolean = True
-        If WAChangesMade = bReply Then
+        If WAChangesMade = True Then
             Dim intMsgBoxReply = MsgBox("You have made changes to your configuration.  To overwrite the old configuration file, press ""Yes"".  If you wish to exit anyway, press ""No"".  If you wish to cancel, press ""Cancel"".", MsgBoxStyle.YesNoCancel, "Overwrite Changes?")
             Dim bCloseApp As Boolean
             If intMsgBoxReply = MsgBoxResult.Yes Or intMsgBoxReply = MsgBoxResult.No Then
@@ -57,8 +56,6 @@ Public Class MainForm
     End Sub
 
     Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim bReply As Boolean
-        bReply = True
         InitializeComponent()
         ' Show and Refresh draw the form before configuration and cache loading, so log lines
         ' written during loading are visible.
@@ -80,7 +77,7 @@ Public Class MainForm
 
         Refresh()
 
-        If chkStartup.Checked = bReply Then
+        If chkStartup.Checked = True Then
             ATimerStart()
             ShowInTaskbar = True
             WindowState = FormWindowState.Minimized
@@ -111,8 +108,6 @@ Public Class MainForm
     ''' that is not a number, so such input ends up at the minimum.
     ''' </summary>
     Private Sub AUpdateDelayIter()
-        Dim bReply As Boolean
-        bReply = True
         Dim intTempInput As Integer
         Dim intTempOriginal As Integer
         Dim bChangeWaring As Boolean = False
@@ -151,7 +146,7 @@ Public Class MainForm
             bChangeWaring = True
         End If
 
-        If bChangeWaring = bReply Then
+        If bChangeWaring = True Then
             ALog("Delay set to " & WAIterations & " iteration(s) of " & WADelay & " milliseconds each.")
             ' With 3 iterations of 500 ms this logs 0-500 ms for direct commands and 1500-2000 ms
             ' for interactive ones. A command is seen 0-500 ms after it is written and runs 3
@@ -172,19 +167,17 @@ Public Class MainForm
     ''' window of its class exists yet.
     ''' </summary>
     Private Sub ATimerStart()
-        Dim bReply As Boolean
-        bReply = True
         ' The interval is set before Start so a changed delay takes effect.
         timerMonitor.Interval = WADelay
         timerMonitor.Start()
-        If timerMonitor.Enabled = bReply And WAStartWinamp = bReply Then
+        If timerMonitor.Enabled = True And WAStartWinamp = True Then
             Const ClassName As String = "Winamp v1.x"
             Dim ApplicationHandle As New IntPtr
             Dim intVar As Object
             Dim objWinampProc As Object
             ApplicationHandle = MediaPlayer.FindWindow(ClassName, Nothing)
             If ApplicationHandle.ToInt32 = 0 Then
-                If WAStartWinamp = bReply Then
+                If WAStartWinamp = True Then
                     ' Winamp is started without waiting for it. The /class argument uses the same
                     ' class name FindWindow searches for, so the new window can be found.
                     objWinampProc = Shell(CStr("""" & WAFileWinamp & """" & " /class=""" & ClassName & """"), AppWinStyle.MinimizedNoFocus, False)
@@ -279,7 +272,6 @@ Public Class MainForm
     ''' </summary>
     Private Sub ASaveConfigurationFile()
         Dim bAddCfgResult As Boolean = True
-        Dim bReply As Boolean = True
 
         ' Str leaves a leading space here; the value is read back through Val, which ignores it.
         bAddCfgResult = AddConfig(WADefaultKey, cfgIterations, Str(WAIterations))
@@ -293,37 +285,37 @@ Public Class MainForm
         Select Case WASuppressLog
             Case False
                 bAddCfgResult = AddConfig(WADefaultKey, cfgSuppressLog, "NO")
-            Case bReply
+            Case True
                 bAddCfgResult = AddConfig(WADefaultKey, cfgSuppressLog, "YES")
         End Select
         Select Case WARandom
             Case False
                 bAddCfgResult = AddConfig(WADefaultKey, cfgRandom, "NO")
-            Case bReply
+            Case True
                 bAddCfgResult = AddConfig(WADefaultKey, cfgRandom, "YES")
         End Select
         Select Case WAStartup
             Case False
                 bAddCfgResult = AddConfig(WADefaultKey, cfgStartup, "NO")
-            Case bReply
+            Case True
                 bAddCfgResult = AddConfig(WADefaultKey, cfgStartup, "YES")
         End Select
         Select Case WAStartWinamp
             Case False
                 bAddCfgResult = AddConfig(WADefaultKey, cfgStartWinamp, "NO")
-            Case bReply
+            Case True
                 bAddCfgResult = AddConfig(WADefaultKey, cfgStartWinamp, "YES")
         End Select
         Select Case WARepeat
             Case False
                 bAddCfgResult = AddConfig(WADefaultKey, cfgRepeat, "NO")
-            Case bReply
+            Case True
                 bAddCfgResult = AddConfig(WADefaultKey, cfgRepeat, "YES")
         End Select
         Select Case WAShowSong
             Case False
                 bAddCfgResult = AddConfig(WADefaultKey, cfgShowSong, "NO")
-            Case bReply
+            Case True
                 bAddCfgResult = AddConfig(WADefaultKey, cfgShowSong, "YES")
         End Select
 
@@ -435,17 +427,15 @@ Public Class MainForm
     ''' </summary>
     Private Sub btnMonitor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMonitor.Click
         Dim intMsgBoxReply As Object
-        Dim bReply As Boolean
-        bReply = True
         Dim comReturnMsg
 
         ALog("User changed WoWAMP Monitoring Mode.")
 
-        If timerMonitor.Enabled = bReply Then
+        If timerMonitor.Enabled = True Then
             ATimerStop()
         ElseIf WAChangesMade = False Then
             ATimerStart()
-            If WAStartWinamp = bReply Then
+            If WAStartWinamp = True Then
                 comReturnMsg = MediaPlayer.FindWinampWindow()
             End If
         Else
@@ -527,11 +517,9 @@ Public Class MainForm
     ''' WAIterations ticks.
     ''' </summary>
     Public Sub timerMonitor_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles timerMonitor.Tick
-        Dim bReply As Boolean
-        bReply = True
         ' Guards against a tick starting while another is still running. boolInTick is reset only
         ' at the very end, so a Return added before that point would stop monitoring for good.
-        If boolInTick = bReply Then
+        If boolInTick = True Then
             Return
         End If
         boolInTick = True
@@ -552,7 +540,7 @@ Public Class MainForm
         End If
 
         'do actual monitoring of file
-        If WAValidWTF = bReply Then
+        If WAValidWTF = True Then
             ' If the file cannot be opened or read, execution jumps to L0 with the contents still
             ' empty. That case is reported below as unreadable.
             On Error GoTo L0
@@ -741,8 +729,7 @@ L0:
     Private Sub btnCommitChanges_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCommitChanges.Click
 
         'See if user wants to save changes 
-        Dim bReply As Boolean = True
-        If WAChangesMade = bReply Then
+        If WAChangesMade = True Then
             Dim intMsgBoxReply = MsgBox("You have made changes to your configuration.  To overwrite the old configuration file, press ""Yes"".  If you wish to revert to the old values, press ""No"".  If you wish to cancel, press ""Cancel"".", MsgBoxStyle.YesNoCancel, "Overwrite Changes?")
             If intMsgBoxReply = MsgBoxResult.Yes Then
                 ASaveConfigurationFile()
@@ -786,7 +773,6 @@ L0:
     ''' with.
     ''' </summary>
     Private Sub btnPlaylists_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPlaylists.Click
-        Dim bReply As Boolean = True
         Dim dlgResult
         Dim strFileName As String
 
@@ -839,7 +825,7 @@ L0:
 
                 End If
 
-                If bCanAdd = bReply Then
+                If bCanAdd = True Then
                     Dim strFileNameShort As String
                     strFileNameShort = Strings.Right(dlgPlayFiles.FileName, Len(dlgPlayFiles.FileName) - Len(GetPath(dlgPlayFiles.FileName)))
                     Dim intShortFileName As Integer = InStr(strFileNameShort, ".")
@@ -894,7 +880,7 @@ L0:
                             End Select
                         End If
 
-                        If bCanAdd = bReply Then
+                        If bCanAdd = True Then
                             ' The file path is stored uppercased.
                             AddConfig(objResponse, Value, UCase(Trim(dlgPlayFiles.FileName)))
                             ALog("Config Value Added: [" & objResponse & "]\" & Value & " > " & dlgPlayFiles.FileName, 3)
@@ -1050,7 +1036,6 @@ L0:
         If strDeath = constNOTHING Then
             strDeath = SearchConfig(WADefaultKey, WAEntryDeath)
         End If
-        Dim bReply As Boolean = False
         Dim strConfMessage As String
         strConfMessage = "Would you like to select new Default Music?  This music will play if there is" & CrLf & "no other playlist to be found (such as zone-specific music or combat-related music) or if" & CrLf & "the player is neither dead or in combat."
         If strNormal = constNOTHING Then

@@ -182,7 +182,6 @@ Public Module MediaPlayer
 
     End Function
     Public Function PlayFile(ByVal strFileName As Object) As String
-        Dim bTrue As Boolean = True
         Dim cds As New COPYDATASTRUCT
         Dim hwnd As IntPtr
         Dim sendResult As Object
@@ -200,7 +199,7 @@ Public Module MediaPlayer
         If UCase(Trim(strFileName)) <> UCase(Trim(WALastPlayFile)) Then
             hwnd = FindWinampWindow()
             If hwnd.ToInt32 <> 0 Then
-                If File.Exists(strFileName) = bTrue Then
+                If File.Exists(strFileName) = True Then
                     lastFile = WALastPlayFile
                     ' Remember where the previous playlist stopped
                     If File.Exists(WALastPlayFile) And Trim(UCase(WALastPlayFile)) <> "" Then
@@ -241,7 +240,7 @@ Public Module MediaPlayer
                     ' Look for a saved position for the new playlist
                     cacheEntry = Cache.GetCacheEntry(strFileName)
                     useCache = False
-                    If cacheEntry.EntryCached = bTrue Then
+                    If cacheEntry.EntryCached = True Then
                         fileModified = Format(File.GetLastWriteTime(strFileName), "G")
                         ' Both sides are trimmed and upper-cased, so only the formatted date text
                         ' decides whether the entry is used.
@@ -277,18 +276,18 @@ Public Module MediaPlayer
                             iTries += 1
                         Loop
                     End If
-                    If useCache = bTrue Then
+                    If useCache = True Then
                         ' Applied after the track has been settled, so the seconds land on
                         ' whichever track ended up current.
                         WAC_SetSongPosMS(hwnd, cacheEntry.SongPosition * 1000)
                     End If
 
-                    If WARandom = bTrue Then
+                    If WARandom = True Then
                         WAC_SetShuffle(hwnd, 1)
                     Else
                         WAC_SetShuffle(hwnd, 0)
                     End If
-                    If WARepeat = bTrue Then
+                    If WARepeat = True Then
                         WAC_SetRepeat(hwnd, 1)
                     Else
                         WAC_SetRepeat(hwnd, 0)
