@@ -95,13 +95,13 @@ Module Cache
             If UBound(fields) > 3 Then
 
                 'go ahead and build structure for this entry
-                cache.FileName = Trim(UCase(fields(0)))
+                cache.FileName = Trim(UCase(fields(WoWAMPCacheConsts.Filename)))
                 ' Val returns 0 for non-numeric text, so malformed fields load as 0 rather than
                 ' throwing.
-                cache.SongPosition = CInt(Val(fields(1)))
-                cache.TrackPosition = CInt(Val(fields(2)))
+                cache.SongPosition = CInt(Val(fields(WoWAMPCacheConsts.SongPosition)))
+                cache.TrackPosition = CInt(Val(fields(WoWAMPCacheConsts.TrackPosition)))
 
-                cache.DateModified = Trim(UCase(fields(3)))
+                cache.DateModified = Trim(UCase(fields(WoWAMPCacheConsts.DateModified)))
                 cache.EntryCached = False
                 cache.Position = i
 

@@ -171,7 +171,7 @@ Public Class MainForm
         timerMonitor.Interval = WADelay
         timerMonitor.Start()
         If timerMonitor.Enabled = True And WAStartWinamp = True Then
-            Const ClassName As String = "Winamp v1.x"
+            Const ClassName As String = WINAMP_CLASSNAME
             Dim ApplicationHandle As New IntPtr
             Dim intVar As Object
             Dim objWinampProc As Object

@@ -215,7 +215,7 @@ Public Module MediaPlayer
                             ' The timestamp is stored as text in the "G" format. On load it must
                             ' match the playlist's current write time in the same format, so any
                             ' save of the playlist file discards the old position.
-                            lastModified = Format(File.GetLastWriteTime(WALastPlayFile), "G")
+                            lastModified = Format(File.GetLastWriteTime(WALastPlayFile), Cache.WoWAMPCacheConsts.DateFormat)
                             newEntry.DateModified = lastModified
                             newEntry.FileName = lastFile
                             newEntry.TrackPosition = trackPos
@@ -241,7 +241,7 @@ Public Module MediaPlayer
                     cacheEntry = Cache.GetCacheEntry(strFileName)
                     useCache = False
                     If cacheEntry.EntryCached = True Then
-                        fileModified = Format(File.GetLastWriteTime(strFileName), "G")
+                        fileModified = Format(File.GetLastWriteTime(strFileName), Cache.WoWAMPCacheConsts.DateFormat)
                         ' Both sides are trimmed and upper-cased, so only the formatted date text
                         ' decides whether the entry is used.
                         If UCase(Trim(fileModified)) = UCase(Trim(cacheEntry.DateModified)) Then
@@ -321,7 +321,7 @@ Public Module MediaPlayer
         ' A pause follows a send only when the id differs from the last one sent. Repeated
         ' identical commands go out back to back.
         If iCommand <> lastCommandID Then
-            Sleep(5)
+            Sleep(WAC_sleep)
             lastCommandID = iCommand
         End If
 
@@ -350,7 +350,7 @@ Public Module MediaPlayer
         wmResult = SendMessage(hwind, WINAMPClass.WM_USER, 0, iCommand)
 
         If iCommand <> lastCommandID Then
-            Sleep(5)
+            Sleep(WAC_sleep)
             lastCommandID = iCommand
         End If
 
@@ -363,7 +363,7 @@ Public Module MediaPlayer
         wmResult = SendMessage(hwind, WINAMPClass.WM_COMMAND, iCommand, 0)
 
         If iCommand <> lastCommandID Then
-            Sleep(5)
+            Sleep(WAC_sleep)
             lastCommandID = iCommand
         End If
 
@@ -376,7 +376,7 @@ Public Module MediaPlayer
         wmResult = SendMessage(hwind, WINAMPClass.WM_COMMAND, iCommand, 0)
 
         If iCommand <> lastCommandID Then
-            Sleep(5)
+            Sleep(WAC_sleep)
             lastCommandID = iCommand
         End If
 
@@ -389,7 +389,7 @@ Public Module MediaPlayer
         wmResult = SendMessage(hwind, WINAMPClass.WM_USER, milliseconds, iCommand)
 
         If iCommand <> lastCommandID Then
-            Sleep(5)
+            Sleep(WAC_sleep)
             lastCommandID = iCommand
         End If
 
@@ -404,7 +404,7 @@ Public Module MediaPlayer
         wmResult = SendMessage(hwind, WINAMPClass.WM_USER, trackpos - 1, iCommand)
 
         If iCommand <> lastCommandID Then
-            Sleep(5)
+            Sleep(WAC_sleep)
             lastCommandID = iCommand
         End If
 
@@ -417,7 +417,7 @@ Public Module MediaPlayer
         wmResult = SendMessage(hwind, WINAMPClass.WM_COMMAND, iCommand, 0)
 
         If iCommand <> lastCommandID Then
-            Sleep(5)
+            Sleep(WAC_sleep)
             lastCommandID = iCommand
         End If
 
@@ -431,7 +431,7 @@ Public Module MediaPlayer
         wmResult = SendMessage(hwind, WINAMPClass.WM_USER, 0, iCommand)
 
         If iCommand <> lastCommandID Then
-            Sleep(5)
+            Sleep(WAC_sleep)
             lastCommandID = iCommand
         End If
 
@@ -450,7 +450,7 @@ Public Module MediaPlayer
         wmResult = SendMessage(hwind, WINAMPClass.WM_USER, 0, iCommand)
 
         If iCommand <> lastCommandID Then
-            Sleep(5)
+            Sleep(WAC_sleep)
             lastCommandID = iCommand
         End If
 
@@ -468,7 +468,7 @@ Public Module MediaPlayer
         wmResult = SendMessage(hwind, WINAMPClass.WM_USER, 0, iCommand)
 
         If iCommand <> lastCommandID Then
-            Sleep(5)
+            Sleep(WAC_sleep)
             lastCommandID = iCommand
         End If
 
@@ -485,7 +485,7 @@ Public Module MediaPlayer
         wmResult = SendMessage(hwind, WINAMPClass.WM_COMMAND, iCommand, 0)
 
         If iCommand <> lastCommandID Then
-            Sleep(5)
+            Sleep(WAC_sleep)
             lastCommandID = iCommand
         End If
 
@@ -498,7 +498,7 @@ Public Module MediaPlayer
         wmResult = SendMessage(hwind, WINAMPClass.WM_COMMAND, iCommand, 0)
 
         If iCommand <> lastCommandID Then
-            Sleep(5)
+            Sleep(WAC_sleep)
             lastCommandID = iCommand
         End If
 
@@ -511,7 +511,7 @@ Public Module MediaPlayer
         wmResult = SendMessage(hwind, WINAMPClass.WM_COMMAND, iCommand, 0)
 
         If iCommand <> lastCommandID Then
-            Sleep(5)
+            Sleep(WAC_sleep)
             lastCommandID = iCommand
         End If
         ' Blocks the caller, checking status every 200, until Winamp is neither playing (1) nor
@@ -532,7 +532,7 @@ Public Module MediaPlayer
             wmResult = SendMessage(hwind, WINAMPClass.WM_COMMAND, iCommand, 0)
 
             If iCommand <> lastCommandID Then
-                Sleep(5)
+                Sleep(WAC_sleep)
                 lastCommandID = iCommand
             End If
         Next
@@ -548,7 +548,7 @@ Public Module MediaPlayer
             wmResult = SendMessage(hwind, WINAMPClass.WM_COMMAND, iCommand, 0)
 
             If iCommand <> lastCommandID Then
-                Sleep(5)
+                Sleep(WAC_sleep)
                 lastCommandID = iCommand
             End If
         Next
@@ -562,7 +562,7 @@ Public Module MediaPlayer
         wmResult = SendMessage(hwind, WINAMPClass.WM_USER, value, iCommand)
 
         If iCommand <> lastCommandID Then
-            Sleep(5)
+            Sleep(WAC_sleep)
             lastCommandID = iCommand
         End If
 
