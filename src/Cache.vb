@@ -145,7 +145,6 @@ Module Cache
         Dim filesPointer As Integer
         Dim WACacheArray As Array
         Dim intLoadCount As Integer
-        Dim intReturn As Integer
 
         strFilename = WAAppDir + WAFileCache
         intLoadCount = 0
@@ -183,9 +182,7 @@ Module Cache
 
         End If
 
-        intReturn = intLoadCount
-
-        LoadCacheFile = intReturn
+        LoadCacheFile = intLoadCount
 
     End Function
 

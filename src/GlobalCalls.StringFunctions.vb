@@ -15,10 +15,8 @@ Partial Module GlobalCalls
     ''' Removes both the uppercase and lowercase forms of charToRemove.
     ''' </summary>
     Function strRemoveCharCaseInsensitive(ByVal charToRemove As String, ByVal str As String) As String
-        Dim mystr As String
-        mystr = charToRemove
-        strRemoveCharCaseInsensitive = Replace(str, UCase(mystr), "")
-        strRemoveCharCaseInsensitive = Replace(strRemoveCharCaseInsensitive, LCase(mystr), "")
+        strRemoveCharCaseInsensitive = Replace(str, UCase(charToRemove), "")
+        strRemoveCharCaseInsensitive = Replace(strRemoveCharCaseInsensitive, LCase(charToRemove), "")
     End Function
 
     ''' <summary>

@@ -38,7 +38,7 @@ Public Class MainForm
         Dim strPath = GetPath(txtWoWDir.Text)
         ALog("User Browsing for New WoW Directory")
         If Not strPath = "" Then
-            dlgOpenFile.InitialDirectory = CStr(strPath)
+            dlgOpenFile.InitialDirectory = strPath
             dlgOpenFile.FileName = ""
         End If
         dlgOpenFile.Title = "Browse for WoW Application (wow.exe)"
@@ -47,7 +47,7 @@ Public Class MainForm
         ' WAFileWTF to it.
         strPath = Trim(GetPath(dlgOpenFile.FileName))
         If Not dlgResult = DialogResult.Cancel Then
-            txtWoWDir.Text = CStr(strPath)
+            txtWoWDir.Text = strPath
             WADirWoW = txtWoWDir.Text
             ACheckforWTF()
         Else
@@ -180,7 +180,7 @@ Public Class MainForm
                 If WAStartWinamp = True Then
                     ' Winamp is started without waiting for it. The /class argument uses the same
                     ' class name FindWindow searches for, so the new window can be found.
-                    objWinampProc = Shell(CStr("""" & WAFileWinamp & """" & " /class=""" & ClassName & """"), AppWinStyle.MinimizedNoFocus, False)
+                    objWinampProc = Shell("""" & WAFileWinamp & """" & " /class=""" & ClassName & """", AppWinStyle.MinimizedNoFocus, False)
                 End If
                 ' Tries FindWindow at most ten times with a pause of 500 between attempts, then
                 ' pauses once more. This all happens on the calling thread before monitoring is
@@ -747,14 +747,14 @@ L0:
         Dim strPath = GetPath(txtWinampDir.Text)
         ALog("User browsing for new Winamp application")
         If Not strPath = "" Then
-            dlgOpenFile.InitialDirectory = CStr(strPath)
+            dlgOpenFile.InitialDirectory = strPath
             dlgOpenFile.FileName = ""
         End If
         dlgOpenFile.Title = "Browse for Winamp Application (winamp.exe)"
         Dim dlgResult = dlgOpenFile.ShowDialog
         strPath = dlgOpenFile.FileName
         If Not dlgResult = DialogResult.Cancel Then
-            txtWinampDir.Text = CStr(strPath)
+            txtWinampDir.Text = strPath
             WAFileWinamp = txtWinampDir.Text
             ACheckForWinamp()
             WAChangesMade = True

@@ -142,7 +142,6 @@ Public Module MediaPlayer
     Public Function SetMediaPlayer(ByVal strCommand As String, Optional ByVal Arg1 As String = "", Optional ByVal Arg2 As Long = -1) As String
         Dim strResult As String = ""
         Dim Winwnd As IntPtr
-        Dim strWinCommands() As String
 
         ' The setting is trimmed and upper-cased before matching, so Constants.WAPlayerWinamp has
         ' to be upper case to match.
@@ -170,8 +169,7 @@ Public Module MediaPlayer
                     End Select
                     ' The "Issuing" line is added for any command once the window is found,
                     ' including commands no case above handles.
-                    strWinCommands = New String() {strResult, "Issuing ", strCommand, " Command to Winamp", Constants.CrLF}
-                    strResult = String.Concat(strWinCommands)
+                    strResult &= "Issuing " & strCommand & " Command to Winamp" & Constants.CrLF
                 End If
             Case Else   ' We don't go for any other players right now
                 strResult &= "Could not find appropriate media player." & Constants.CrLF
@@ -425,7 +423,6 @@ Public Module MediaPlayer
     Public Function WAC_GetTrackPos(ByVal hwind As IntPtr) As Integer
         Dim iCommand As Integer
         Dim wmResult As Integer
-        Dim iTrackPosition As Integer
 
         iCommand = WINAMPClass.WM_USER_IDs.GetTrackPos
         wmResult = SendMessage(hwind, WINAMPClass.WM_USER, 0, iCommand)
@@ -437,14 +434,12 @@ Public Module MediaPlayer
 
         ' The raw reply is raised by one before it is returned. Cached TrackPosition values hold
         ' this raised form.
-        iTrackPosition = wmResult + 1
-        Return iTrackPosition
+        Return wmResult + 1
 
     End Function
     Public Function WAC_GetSongPosMS(ByVal hwind As IntPtr) As Integer
         Dim iCommand As Integer
         Dim wmResult As Integer
-        Dim result As Integer
 
         iCommand = WINAMPClass.WM_USER_IDs.GetSongPosMS
         wmResult = SendMessage(hwind, WINAMPClass.WM_USER, 0, iCommand)
@@ -454,15 +449,12 @@ Public Module MediaPlayer
             lastCommandID = iCommand
         End If
 
-        result = wmResult
-
-        WAC_GetSongPosMS = result
+        WAC_GetSongPosMS = wmResult
 
     End Function
     Public Function WAC_GetStatus(ByVal hwind As IntPtr) As Integer
         Dim iCommand As Integer
         Dim wmResult As Integer
-        Dim result As Integer
 
         iCommand = WINAMPClass.WM_USER_IDs.GetStatus
         wmResult = SendMessage(hwind, WINAMPClass.WM_USER, 0, iCommand)
@@ -472,9 +464,8 @@ Public Module MediaPlayer
             lastCommandID = iCommand
         End If
 
-        result = wmResult
         ' 1 = Playing, 3 = Paused, 0 = Stopped
-        WAC_GetStatus = result
+        WAC_GetStatus = wmResult
 
     End Function
     Public Sub WAC_Prev(ByVal hwind As IntPtr)
@@ -568,15 +559,9 @@ Public Module MediaPlayer
 
     End Sub
     Public Function FindWinampWindow() As IntPtr
-        Dim strClass As String = WINAMP_CLASSNAME
-        Dim strTitle As String = Nothing
-        Dim result As IntPtr
-
         ' Matches by class name alone, and a Nothing title accepts any window text. Returns zero
         ' when no such window exists.
-        result = FindWindow(strClass, strTitle)
-
-        FindWinampWindow = result
+        FindWinampWindow = FindWindow(WINAMP_CLASSNAME, Nothing)
 
     End Function
     Public Function GetWinampSong() As String
@@ -585,9 +570,8 @@ Public Module MediaPlayer
         Dim liTitleEnd As Integer
         Dim liStart As Integer
         Dim liEnd As Integer
-        Dim lclsName As String = WINAMP_CLASSNAME
 
-        lhwndWinamp = FindWindow(lclsName, vbNullString)
+        lhwndWinamp = FindWindow(WINAMP_CLASSNAME, vbNullString)
         If lhwndWinamp.Equals(IntPtr.Zero) Then
             GetWinampSong = "Not running"
             Exit Function
