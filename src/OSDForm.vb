@@ -34,7 +34,7 @@ Partial Public Class OSDForm
     ''' Display stage advanced by timerShow_Tick: 0 entering, 1 computing hold time, 2 and 3
     ''' holding, 4 leaving, 5 closing. Each tick handles only one stage.
     ''' </summary>
-    Public OSDEnabled As Int32 = 0
+    Public OSDStage As Int32 = 0
 
     Private Sub osdform_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
@@ -51,7 +51,7 @@ Partial Public Class OSDForm
         SetWindowPos(Me.Handle, HWND_TOPMOST, 0, 0, 0, 0, SWP_NOMOVE Or SWP_NOSIZE)
 
 
-        OSDEnabled = 0
+        OSDStage = 0
 
         ' The form must already be at its resting spot. This position is the target of the entry
         ' and the start of the exit.
@@ -106,19 +106,19 @@ Partial Public Class OSDForm
         Dim counter As Int32
         Dim thistime As Int32
 
-        If OSDEnabled = 5 Then
+        If OSDStage = 5 Then
             Me.Close()
             Exit Sub
         End If
 
-        If OSDEnabled = 4 Then
+        If OSDStage = 4 Then
             currSTEP += 1
 
 
             ' Hides at once, and the next tick closes the form.
             If GlobalVars.WAShowSongOut = "DISAPPEAR" Then
                 Me.Visible = False
-                OSDEnabled = 5
+                OSDStage = 5
             End If
 
             If Strings.Left(GlobalVars.WAShowSongOut, 4) = "FADE" Then
@@ -140,20 +140,20 @@ Partial Public Class OSDForm
 
             If currSTEP = maxSTEPS Then
                 Me.Visible = False
-                OSDEnabled = 5
+                OSDStage = 5
             End If
 
 
             Exit Sub
         End If
 
-        If OSDEnabled = 3 Then
+        If OSDStage = 3 Then
 
             Me.timerShow.Interval = 15
             ' The entry leaves currSTEP at maxSTEPS, or at 1 for APPEAR, so the exit count must
             ' restart from zero.
             currSTEP = 0
-            OSDEnabled = 4
+            OSDStage = 4
 
             Exit Sub
         End If
@@ -161,12 +161,12 @@ Partial Public Class OSDForm
 
         ' The computed interval is used for both the stage 2 and stage 3 ticks, so the title stays
         ' about twice that long before the exit starts.
-        If OSDEnabled = 2 Then
-            OSDEnabled = 3
+        If OSDStage = 2 Then
+            OSDStage = 3
             Exit Sub
         End If
 
-        If OSDEnabled = 1 Then
+        If OSDStage = 1 Then
 
 
             thistime = 300
@@ -181,16 +181,16 @@ Partial Public Class OSDForm
                 thistime = thistime * 0.9
             Next
 
-            OSDEnabled = 2
+            OSDStage = 2
             Exit Sub
         End If
 
-        If OSDEnabled = 0 Then
+        If OSDStage = 0 Then
             currSTEP += 1
 
             If GlobalVars.WAShowSongIn = "APPEAR" Then
                 Me.Opacity = GlobalVars.WAShowSongAlpha / 100
-                OSDEnabled = 1
+                OSDStage = 1
             End If
 
             If Strings.Left(GlobalVars.WAShowSongIn, 4) = "FADE" Then
@@ -217,7 +217,7 @@ Partial Public Class OSDForm
 
                 Me.Opacity = GlobalVars.WAShowSongAlpha / 100
 
-                OSDEnabled = 1
+                OSDStage = 1
 
             End If
 
