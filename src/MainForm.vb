@@ -110,7 +110,7 @@ Public Class MainForm
     Private Sub AUpdateDelayIter()
         Dim intTempInput As Integer
         Dim intTempOriginal As Integer
-        Dim bChangeWaring As Boolean = False
+        Dim bChangeWarning As Boolean = False
 
         'start iterations code
         intTempOriginal = WAIterations
@@ -126,7 +126,7 @@ Public Class MainForm
         txtIterations.Text = Trim(Str(intTempInput))
         If WAIterations <> intTempOriginal Then
             WAChangesMade = True
-            bChangeWaring = True
+            bChangeWarning = True
         End If
 
         'start delay code
@@ -143,10 +143,10 @@ Public Class MainForm
 
         If WADelay <> intTempOriginal Then
             WAChangesMade = True
-            bChangeWaring = True
+            bChangeWarning = True
         End If
 
-        If bChangeWaring = True Then
+        If bChangeWarning = True Then
             ALog("Delay set to " & WAIterations & " iteration(s) of " & WADelay & " milliseconds each.")
             ' With 3 iterations of 500 ms this logs 0-500 ms for direct commands and 1500-2000 ms
             ' for interactive ones. A command is seen 0-500 ms after it is written and runs 3
@@ -541,9 +541,9 @@ Public Class MainForm
 
         'do actual monitoring of file
         If WAValidWTF = True Then
-            ' If the file cannot be opened or read, execution jumps to L0 with the contents still
-            ' empty. That case is reported below as unreadable.
-            On Error GoTo L0
+            ' If the file cannot be opened or read, execution jumps to ReadDone with the contents
+            ' still empty. That case is reported below as unreadable.
+            On Error GoTo ReadDone
             Dim checkFile As New FileStream(WADirWoW & WADirWTF & WAFileWTF, FileMode.Open)
             If checkFile.CanRead Then
                 Dim checkStreamReader As New StreamReader(checkFile)
@@ -554,7 +554,7 @@ Public Class MainForm
             checkFile.Close()
 ' Content of one character or less is treated as unreadable, matching the "in the process of
 ' updating" message.
-L0:
+ReadDone:
 
             'see if anything was actually in the wow'wamp file
             If strFileContents.Length > 1 Then
@@ -1114,19 +1114,19 @@ L0:
     ''' which is trimmed to form names like PRESET2.
     ''' </summary>
     Private Sub btnPresets_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPresets.Click
-        Dim intPresetReply As String = InputBox("Type the number of the preset you would like to edit.  Values range between 0 and 4.", "Select Preset", "0")
-        If Not intPresetReply = "" Then
-            Dim intReply As Integer = CInt(Val(intPresetReply))
+        Dim strPresetReply As String = InputBox("Type the number of the preset you would like to edit.  Values range between 0 and 4.", "Select Preset", "0")
+        If Not strPresetReply = "" Then
+            Dim intReply As Integer = CInt(Val(strPresetReply))
             If intReply >= 0 And intReply <= 4 Then
-                intPresetReply = "PRESET" & Trim(Str(intReply))
-                Dim strPreviousSetting As Object = SearchConfig(WAPresetKey, intPresetReply)
+                strPresetReply = "PRESET" & Trim(Str(intReply))
+                Dim strPreviousSetting As Object = SearchConfig(WAPresetKey, strPresetReply)
                 Dim strConfirm As String
                 If Not strPreviousSetting = constNOTHING Then
-                    strConfirm = "Currently, " & intPresetReply & " is set to: " & CrLf & "  " & strPreviousSetting & CrLf & "Would you like to overwrite this value?"
+                    strConfirm = "Currently, " & strPresetReply & " is set to: " & CrLf & "  " & strPreviousSetting & CrLf & "Would you like to overwrite this value?"
                 Else
-                    strConfirm = "Currently, " & intPresetReply & " is not set.  Would you like to set it?"
+                    strConfirm = "Currently, " & strPresetReply & " is not set.  Would you like to set it?"
                 End If
-                Dim objReply As MsgBoxResult = MsgBox(strConfirm, MsgBoxStyle.YesNo, "Set " & intPresetReply & "?")
+                Dim objReply As MsgBoxResult = MsgBox(strConfirm, MsgBoxStyle.YesNo, "Set " & strPresetReply & "?")
                 If objReply = MsgBoxResult.Yes Then
                     dlgPlayFiles.Title = "Browse for Winamp-Playable Files(Death Music)"
                     If Not strPreviousSetting = constNOTHING Then
@@ -1134,8 +1134,8 @@ L0:
                     End If
                     Dim objDialog = dlgPlayFiles.ShowDialog
                     If Not objDialog = DialogResult.Cancel Then
-                        Dim bTemp = AddConfig(WAPresetKey, intPresetReply, dlgPlayFiles.FileName)
-                        ALog("Added: [" & WAPresetKey & "]\" & intPresetReply & " > " & dlgPlayFiles.FileName)
+                        Dim bTemp = AddConfig(WAPresetKey, strPresetReply, dlgPlayFiles.FileName)
+                        ALog("Added: [" & WAPresetKey & "]\" & strPresetReply & " > " & dlgPlayFiles.FileName)
                         WAChangesMade = True
                     End If
                 End If
@@ -1204,24 +1204,24 @@ L0:
             Return
         End If
 
-        Dim intPresetReply As String = InputBox("Type the number of the preset you would like to delete.  Values range between 0 and 4.", "Select Preset", "0")
-        If Not intPresetReply = "" Then
-            Dim intReply As Integer = CInt(Val(intPresetReply))
+        Dim strPresetReply As String = InputBox("Type the number of the preset you would like to delete.  Values range between 0 and 4.", "Select Preset", "0")
+        If Not strPresetReply = "" Then
+            Dim intReply As Integer = CInt(Val(strPresetReply))
             If intReply >= 0 And intReply <= 4 Then
-                intPresetReply = "PRESET" & Trim(Str(intReply))
-                Dim strPreviousSetting As Object = SearchConfig(WAPresetKey, intPresetReply)
+                strPresetReply = "PRESET" & Trim(Str(intReply))
+                Dim strPreviousSetting As Object = SearchConfig(WAPresetKey, strPresetReply)
                 Dim strConfirm As String
                 If Not strPreviousSetting = constNOTHING Then
-                    strConfirm = "Currently, " & intPresetReply & " is set to: " & CrLf & "  " & strPreviousSetting & CrLf & "Are you sure you would like to delete this value?"
-                    Dim objReply As MsgBoxResult = MsgBox(strConfirm, MsgBoxStyle.YesNo, "Delete " & intPresetReply & "?")
+                    strConfirm = "Currently, " & strPresetReply & " is set to: " & CrLf & "  " & strPreviousSetting & CrLf & "Are you sure you would like to delete this value?"
+                    Dim objReply As MsgBoxResult = MsgBox(strConfirm, MsgBoxStyle.YesNo, "Delete " & strPresetReply & "?")
                     If objReply = MsgBoxResult.Yes Then
-                        Dim bTemp = AddConfig(WAPresetKey, intPresetReply, constNOTHING)
-                        ALog("Deleted: [" & WAPresetKey & "]\" & intPresetReply & " > " & strPreviousSetting)
+                        Dim bTemp = AddConfig(WAPresetKey, strPresetReply, constNOTHING)
+                        ALog("Deleted: [" & WAPresetKey & "]\" & strPresetReply & " > " & strPreviousSetting)
 
                         WAChangesMade = True
                     End If
                 Else
-                    MsgBox("Currently, " & intPresetReply & " is not set.")
+                    MsgBox("Currently, " & strPresetReply & " is not set.")
 
                 End If
             End If

@@ -612,10 +612,10 @@ Public Module MediaPlayer
         End If
 
         ' Remove the playlist number if it got included
-        Dim porg As Integer = tmpStr.IndexOf(".")
+        Dim liDot As Integer = tmpStr.IndexOf(".")
         ' Only the text before the first dot is tested, and it is removed together with the dot
         ' when numeric. A title starting with a dot is left alone.
-        If porg > 0 AndAlso IsNumeric(tmpStr.Substring(0, porg)) Then tmpStr = tmpStr.Remove(0, porg + 1)
+        If liDot > 0 AndAlso IsNumeric(tmpStr.Substring(0, liDot)) Then tmpStr = tmpStr.Remove(0, liDot + 1)
 
         ' Return the formatted song title
         GetWinampSong = tmpStr.Trim
